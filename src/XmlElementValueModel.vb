@@ -1,0 +1,52 @@
+Imports System
+Imports System.Xml
+Imports System.Xml.Serialization
+Imports Microsoft.VisualBasic
+''' <summary>
+''' Value model over the first text child of an element. CDATA sections are not XmlText, so they are
+''' not read here.
+''' </summary>
+Public Class XmlElementValueModel
+  Inherits ValueModelImplementation
+
+#Region " Constructor "
+  Public Sub New(ByVal xmlElement As XmlElement)
+    _XmlElement = xmlElement
+  End Sub
+
+
+#End Region
+
+#Region " Properties "
+
+  Private _XmlElement As XmlElement
+  Public ReadOnly Property XmlElement() As XmlElement
+    Get
+      Return _XmlElement
+    End Get
+  End Property
+
+#End Region
+
+#Region " ValueModelImplementation "
+  Protected Overrides Function Primitive_Get() As Object
+    For Each n As System.Xml.XmlNode In XmlElement.ChildNodes
+      If TypeOf n Is XmlText Then Return n.Value
+    Next
+    ' An element without a text child reads as "", not Nothing.
+    Return String.Empty
+  End Function
+
+  Protected Overrides Sub Primitive_Set(ByVal value As Object)
+    For Each n As XmlNode In XmlElement.ChildNodes
+      If TypeOf n Is XmlText Then
+        n.Value = value
+        Exit Sub
+      End If
+    Next
+    ' With no text child present, one is appended, so the next read returns it.
+    XmlElement.AppendChild(XmlElement.OwnerDocument.CreateTextNode(value))
+  End Sub
+
+#End Region
+End Class
