@@ -4,11 +4,14 @@ Imports System.Xml.Serialization
 ''' Subclasses supply raw storage; this class drops unchanged writes and raises ValueChanged after
 ''' real ones.
 ''' </summary>
+<Serializable>
 Public MustInherit Class ValueModelImplementation
   Implements IValueModel
 
 #Region " Private Members "
 
+  ' Subscribers are not serialized; a copy gets a new event on first access.
+  <NonSerialized>
   Private _ValueChanged As MVPEvent
 
 #End Region
