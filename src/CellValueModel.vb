@@ -64,7 +64,9 @@ Public Class CellValueModel
     Return _cellValue
   End Function
   Protected Overrides Sub Primitive_Set(ByVal value As Object)
-    _cellValue = (DataRow(ColumnName) = value)
+    ' Cached first, so the RowChanged this write raises finds the cell equal and stops.
+    _cellValue = value
+    DataRow(ColumnName) = value
   End Sub
 
 #End Region
