@@ -55,6 +55,23 @@ Public Class ModelTests
   End Sub
 
   <Fact>
+  Public Sub MVPEvent_HoldsTargetsWeakly()
+    Dim changed As New MVPEvent
+    Dim target As WeakReference = AddUnreferencedTarget(changed)
+    GC.Collect()
+    GC.WaitForPendingFinalizers()
+    Assert.False(target.IsAlive)
+    changed.Raise("after collection")
+  End Sub
+
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+  Private Function AddUnreferencedTarget(ByVal changed As MVPEvent) As WeakReference
+    Dim recorder As New Recorder
+    changed.Add(recorder, "Handle")
+    Return New WeakReference(recorder)
+  End Function
+
+  <Fact>
   Public Sub MVPEvent_MarshalsToMainForm()
     Dim changed As New MVPEvent
     Dim recorder As New Recorder
