@@ -43,8 +43,9 @@ Public Class XmlCDataSectionValueModel
         Exit Sub
       End If
     Next
-    ' With no section present, one holding value.ToString is appended, so the next read finds it.
-    XmlElement.AppendChild(XmlElement.OwnerDocument.CreateCDataSection(value.ToString))
+    ' With no section present, one holding value's text ("" for Nothing) is appended, so the next
+    ' read finds it.
+    XmlElement.AppendChild(XmlElement.OwnerDocument.CreateCDataSection(Convert.ToString(value)))
   End Sub
 
 #End Region

@@ -120,6 +120,9 @@ Public Class ModelTests
     model.Value = "one"
     model.Value = "two"
     Assert.Equal("<a>t<![CDATA[two]]></a>", document.DocumentElement.OuterXml)
+    Dim empty As New XmlCDataSectionValueModel(document.CreateElement("b"))
+    empty.Value = Nothing
+    Assert.Equal("<b><![CDATA[]]></b>", empty.XmlElement.OuterXml)
   End Sub
 
   <Fact>
