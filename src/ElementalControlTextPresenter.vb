@@ -16,11 +16,13 @@ Public Class ElementalControlTextPresenter
       If _Model IsNot Nothing Then
         _Model.ValueChanged.Remove(Me)
       End If
-      _Model = value
+      _Model = Nothing
       If View IsNot Nothing Then
-        ' The Object is converted to String when assigned to Text.
+        ' The Object is converted to String when assigned to Text. No model is bound yet, so the
+        ' text is not written back.
         View.Text = value.Value
       End If
+      _Model = value
       _Model.ValueChanged.Add(Me, "Model_Changed")
     End Set
   End Property
