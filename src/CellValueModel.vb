@@ -19,7 +19,7 @@ Public Class CellValueModel
     _DataRow = dataRow
     _ColumnName = columnName
     ' The table holds this handler, so the model lives as long as the table.
-    AddHandler DirectCast(dataRow.Table, DataTable).RowChanged, AddressOf DataTable_OnRowChanged
+    AddHandler dataRow.Table.RowChanged, AddressOf DataTable_OnRowChanged
     ' Cached copy, compared against the cell on each row change.
     _cellValue = DataRow(ColumnName)
   End Sub

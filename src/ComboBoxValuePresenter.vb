@@ -32,7 +32,7 @@ Public Class ComboBoxValuePresenter
       If _View IsNot Nothing Then
         RemoveHandler _View.TextChanged, AddressOf Control_TextChanged_EventHandler
         If TypeOf ([View]) Is ComboBox Then
-          RemoveHandler DirectCast(_View, ComboBox).SelectedIndexChanged, AddressOf Control_TextChanged_EventHandler
+          RemoveHandler _View.SelectedIndexChanged, AddressOf Control_TextChanged_EventHandler
         End If
       End If
       _View = value
@@ -41,7 +41,7 @@ Public Class ComboBoxValuePresenter
       If Model IsNot Nothing Then Model_Changed(Nothing)
       AddHandler _View.TextChanged, AddressOf Control_TextChanged_EventHandler
       If TypeOf ([View]) Is ComboBox Then
-        AddHandler DirectCast(_View, ComboBox).SelectedIndexChanged, AddressOf Control_TextChanged_EventHandler
+        AddHandler _View.SelectedIndexChanged, AddressOf Control_TextChanged_EventHandler
       End If
     End Set
   End Property
