@@ -39,10 +39,9 @@ Public MustInherit Class ValueModelImplementation
       Return Primitive_Get()
     End Get
     Set(ByVal value As Object)
-      Dim previous_value As Object = Primitive_Get()
       ' Equal writes return without storing or raising, so a two-way binding that echoes a value
       ' back stops here instead of looping.
-      If AreEqual(previous_value, value) Then
+      If AreEqual(Primitive_Get(), value) Then
         Exit Property
       End If
       Primitive_Set(value)
